@@ -1,0 +1,72 @@
+Imports System.Data.SqlClient
+Imports System.Drawing.Printing
+Imports system.io
+Imports System.Text
+
+Public Class clsApplicationFunctions
+
+    Public Enum ExportType
+        Labels
+        Users
+    End Enum
+    'Create csv file from the source file path means the whatever data we fetched from sql
+    Public Shared Function CreateCSV(ByVal strPath As String, ByVal enExport As ExportType) As Boolean
+        Dim blnOK As Boolean = False
+        Dim oSw As StreamWriter = Nothing
+        Dim ds As DataSet
+
+        Dim intCount As Integer
+
+        Dim strText As String
+        Dim strName As String
+        Dim strAddress1 As String
+        Dim strAddress2 As String
+        Dim strCity As String
+        Dim strState As String
+        Dim strZIP, strCountry, strPhone, strWebSite, strEMail As String
+        Dim strContact, strClubType As String
+        Dim s As New System.Text.StringBuilder
+        Try
+            Select Case enExport
+                Case ExportType.Labels
+                Case ExportType.Users
+                    strPath = strPath + "\Users.csv"
+                    ' This collapses the doubled separator when the folder already ends with a
+                    ' backslash, e.g. "C:\Out\" gives "C:\Out\\Users.csv", which becomes
+                    ' "C:\Out\Users.csv".
+                    strPath = Replace(strPath, "\\", "\")
+                    oSw = New StreamWriter(strPath)
+                    Dim sqlparam(0) As SqlParameter
+                    ' Only users whose UserIsActive matches "True" are exported.
+                    sqlparam(0) = New SqlParameter("@UserIsActive", "True")
+                    ds = clsUsers.GetDataSet(sqlparam)
+                    oSw.WriteLine("UserID, UserName, UserPassword, UserIsActive")
+                    For intCount = 0 To ds.Tables(0).Rows.Count - 1
+                        Dim UserID As String
+                        Dim UserName As String
+                        Dim UserPassword As String
+                        UserID = ds.Tables(0).Rows(intCount).Item("UserID").ToString
+                        ' UserID goes through ToString, so a null value gives an empty field. A
+                        ' null UserName or UserPassword fails the conversion to String and ends
+                        ' the export with False.
+                        UserName = ds.Tables(0).Rows(intCount).Item("UserName")
+                        UserPassword = ds.Tables(0).Rows(intCount).Item("UserPassword")
+                        oSw.WriteLine(UserID & "," & UserName & "," & UserPassword & "," & ds.Tables(0).Rows(intCount).Item("UserIsActive"))
+                    Next
+            End Select
+            blnOK = True
+        Catch exp As Exception
+            MessageBox.Show(exp.Message)
+        Finally
+            ' The writer is flushed and closed even after a failure, so rows written before the
+            ' error stay in the file.
+            If oSw IsNot Nothing Then
+                oSw.Flush()
+                oSw.Close()
+                oSw.Dispose()
+            End If
+        End Try
+        Return blnOK
+
+    End Function
+End Class
