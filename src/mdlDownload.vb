@@ -455,6 +455,7 @@ Module mdlDownload
                     strSql = "DELETE FROM Users"
                     sqlCmd = New SqlCeCommand(strSql, slqCEconnection)
                     sqlCmd.CommandType = CommandType.Text
+                    sqlCmd.ExecuteNonQuery()
                     Thread.Sleep(100)
 
                 End If

@@ -1,0 +1,5 @@
+CREATE TABLE Users (UserID uniqueidentifier NOT NULL PRIMARY KEY, UserName nvarchar(50), UserPassword nvarchar(50), UserIsActive bit);
+CREATE TABLE Products (ProductID uniqueidentifier NOT NULL PRIMARY KEY, ProductBarcode nvarchar(50), ProductDescription nvarchar(100), ProductCost numeric(18, 2));
+CREATE TABLE Stocktake (StocktakeID uniqueidentifier NOT NULL PRIMARY KEY, StocktakeDate datetime, StocktakeNoOfItems int, StocktakeTotalCost numeric(18, 2));
+CREATE TABLE StocktakeDetail (StocktakeDetailID uniqueidentifier NOT NULL PRIMARY KEY, StocktakeID uniqueidentifier, StocktakeDetailDate datetime, ProductID uniqueidentifier, StocktakeDetailWeight numeric(18, 3), StocktakeDetailQty int, StocktakeDetailCost numeric(18, 2));
+CREATE TABLE SDSData (SDSDataID uniqueidentifier NOT NULL PRIMARY KEY);

@@ -1,0 +1,47 @@
+Public Class SetupTests
+    Inherits UiTest
+
+    <Fact>
+    Public Sub SetupSavesSettingForNextStart()
+        Dim strOld As String = clsAppconfigSettings.ReadSetting("ConnectionString")
+        Dim strNew As String = strOld & ";Application Name=Setup"
+        Try
+            RunSta(Sub()
+                       Using Watch(Sub(frm)
+                                       Dim frmOpen As frmSetup = TryCast(frm, frmSetup)
+                                       If frmOpen Is Nothing Then Return
+                                       Assert.Equal(strOld, frmOpen.txtConnectionString.Text)
+                                       frmOpen.txtConnectionString.Text = strNew
+                                       frmOpen.btnSave.PerformClick()
+                                   End Sub)
+                           Using frmDialog As New frmSetup
+                               frmDialog.ShowDialog()
+                           End Using
+                       End Using
+                   End Sub)
+            Assert.Equal(strNew, clsAppconfigSettings.ReadSetting("ConnectionString"))
+            Assert.Contains(strNew, File.ReadAllText(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile))
+        Finally
+            clsAppconfigSettings.WriteSetting("ConnectionString", strOld)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExportWritesActiveUsersToCsv()
+        ResetCentral()
+        Dim guidAdmin As Guid = clsUsers.Insert("admin", "admin", True)
+        Dim guidBob As Guid = clsUsers.Insert("bob", "pw", True)
+        clsUsers.Insert("old", "x", False)
+        Dim strFolder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(strFolder)
+        RunSta(Sub()
+                   Using frmExport As New frmWait(strFolder, False)
+                       frmExport.ShowDialog()
+                   End Using
+               End Sub)
+        Dim astrLines As String() = File.ReadAllLines(Path.Combine(strFolder, "Users.csv"))
+        Assert.Equal("UserID, UserName, UserPassword, UserIsActive", astrLines(0))
+        Assert.Equal({guidAdmin.ToString() & ",admin,admin,True", guidBob.ToString() & ",bob,pw,True"}, astrLines.Skip(1).OrderBy(Function(s) s.Substring(37)))
+    End Sub
+
+End Class
