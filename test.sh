@@ -14,5 +14,10 @@ mono stubs/SqlServer/bin/Release/net48/SqlServer.exe 14330 "$data/Stocktake.db" 
 server=$!
 trap 'kill $server 2>/dev/null; rm -rf "$data"' EXIT
 for i in $(seq 50); do grep -q listening "$data/server.log" && break; sleep 0.2; done
+# The runner runs beside the tests without an AppDomain of their own, with their settings as its
+# .config: unloading a test domain runs WinForms finalizers after Mono has closed the display.
+out=tests/bin/Release/net48
+cp "$HOME"/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.* "$out"
+cp src/App.config "$out/xunit.console.exe.config"
 export MONO_IOMAP=all
-xvfb-run -a -s "-screen 0 1024x768x24" mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Release/net48/Tests.dll "$@"
+xvfb-run -a -s "-screen 0 1024x768x24" mono "$out/xunit.console.exe" "$out/Tests.dll" -noappdomain "$@"

@@ -64,7 +64,7 @@ Public Class DeviceSyncTests
         Finally
             Environment.SetEnvironmentVariable("DEVICE_FOLDER", Nothing)
         End Try
-        Assert.Empty(listOther)
+        Assert.Equal("", String.Join(vbLf, listOther))
         Return blnReview
     End Function
 

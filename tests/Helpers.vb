@@ -72,17 +72,27 @@ Module Helpers
                            End Sub)
             mreDone.Wait()
         End Using
+        If exError Is Nothing Then exError = m_exWatch
+        m_exWatch = Nothing
         If exError IsNot Nothing Then Throw New Exception(exError.ToString(), exError)
     End Sub
 
+    Private m_exWatch As Exception
+
     ''' <summary>
-    ''' Calls handler with each open form every 100 ms on this thread, modal loops included.
+    ''' Calls handler with each open form every 100 ms on this thread, modal loops included. What
+    ''' the handler throws closes that form and fails the test at the end of RunSta.
     ''' </summary>
     Function Watch(ByVal handler As Action(Of Form)) As Timer
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  For Each frm As Form In Application.OpenForms.Cast(Of Form).ToArray
-                                     handler(frm)
+                                     Try
+                                         handler(frm)
+                                     Catch ex As Exception
+                                         If m_exWatch Is Nothing Then m_exWatch = ex
+                                         frm.Close()
+                                     End Try
                                  Next
                              End Sub
         tmr.Start()

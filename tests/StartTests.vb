@@ -51,9 +51,10 @@ Public Class StartTests
                        mdlDownload.Main()
                    End Sub)
         Next
-        ' The tray icon goes as it does when the program's process ends: Mono's finalizer cannot
-        ' remove it while the test domain unloads.
+        ' As when the program's process ends: the tray icon goes and the device is no longer
+        ' handled, so the sync tests run the handler alone.
         RunSta(Sub() CType(GetPrivate(GetType(mdlDownload), "NotifyIcon"), NotifyIcon).Visible = False)
+        GetType(mdlDownload).GetProperty("x_Activesync", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         Assert.Equal({"True Download Utitility - Waiting for Connection Saving Settings... Program Restarted &Data/&Setup/&Exit",
                       "True Download Utitility - Waiting for Connection Please connect mobile device via USB to download database &Data/&Setup/&Exit"}, listSeen)
         Assert.Equal("", clsAppconfigSettings.ReadSetting("StartUpMessage"))
