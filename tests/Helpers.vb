@@ -67,6 +67,11 @@ Module Helpers
                                    body()
                                Catch ex As Exception
                                    exError = ex
+                               Finally
+                                   For Each frm As Form In m_setSeen
+                                       frm.Dispose()
+                                   Next
+                                   m_setSeen.Clear()
                                End Try
                                mreDone.Set()
                            End Sub)
@@ -78,15 +83,18 @@ Module Helpers
     End Sub
 
     Private m_exWatch As Exception
+    Private ReadOnly m_setSeen As New HashSet(Of Form)
 
     ''' <summary>
     ''' Calls handler with each open form every 100 ms on this thread, modal loops included. What
-    ''' the handler throws closes that form and fails the test at the end of RunSta.
+    ''' the handler throws closes that form and fails the test at the end of RunSta, which also
+    ''' disposes the forms seen: Mono's finalizers fail on them once the display is closed.
     ''' </summary>
     Function Watch(ByVal handler As Action(Of Form)) As Timer
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  For Each frm As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                     m_setSeen.Add(frm)
                                      Try
                                          handler(frm)
                                      Catch ex As Exception
