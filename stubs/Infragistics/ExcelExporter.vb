@@ -12,7 +12,7 @@ Namespace Infragistics.Win.UltraWinGrid.ExcelExport
 
         ' Writes band 0 of the grid as one worksheet of a new .xls file: the visible columns'
         ' captions, then one row per bound row with that row's appearance.
-        Public Function Export(grid As UltraGrid, fileName As String) As Infragistics.Excel.Workbook
+        Public Sub Export(grid As UltraGrid, fileName As String)
             Dim book As New Infragistics.Excel.Workbook()
             Dim sheet = book.Worksheets.Add("Sheet1")
             Dim cols As New List(Of UltraGridColumn)
@@ -35,8 +35,7 @@ Namespace Infragistics.Win.UltraWinGrid.ExcelExport
                 i += 1
             Next
             book.Save(fileName)
-            Return book
-        End Function
+        End Sub
     End Class
 
 End Namespace
