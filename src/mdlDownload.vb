@@ -164,7 +164,7 @@ Module mdlDownload
 
         Try
 
-            For Each prgProcess As Process In Process.GetProcesses()
+            For Each prgProcess As Process In Process.GetProcessesByName(Process.GetCurrentProcess().ProcessName)
                 ' A second copy started while one is running leaves here, before any tray icon or
                 ' device handler is set up.
                 If prgProcess.ProcessName = Process.GetCurrentProcess().ProcessName And prgProcess.Id <> Process.GetCurrentProcess().Id Then
