@@ -212,6 +212,7 @@ Module mdlDownload
             ' Runs a message loop with no main form, so the tray icon stays alive until
             ' Application.Exit is called.
             Application.Run()
+            NotifyIcon.Visible = False
 
         Catch ex As Exception
             ' With Debug set to 1 the error is shown on screen; with any other value it is

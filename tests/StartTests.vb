@@ -51,9 +51,9 @@ Public Class StartTests
                        mdlDownload.Main()
                    End Sub)
         Next
-        ' As when the program's process ends: the tray icon goes and the device is no longer
-        ' handled, so the sync tests run the handler alone.
-        RunSta(Sub() CType(GetPrivate(GetType(mdlDownload), "NotifyIcon"), NotifyIcon).Visible = False)
+        ' Main hides the tray icon once Exit has ended its loop. As when the program's process
+        ' ends, the device is no longer handled, so the sync tests run the handler alone.
+        Assert.False(CType(GetPrivate(GetType(mdlDownload), "NotifyIcon"), NotifyIcon).Visible)
         GetType(mdlDownload).GetProperty("x_Activesync", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         Assert.Equal({"True Download Utitility - Waiting for Connection Saving Settings... Program Restarted &Data/&Setup/&Exit",
                       "True Download Utitility - Waiting for Connection Please connect mobile device via USB to download database &Data/&Setup/&Exit"}, listSeen)
