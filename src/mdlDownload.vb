@@ -212,7 +212,6 @@ Module mdlDownload
             ' Runs a message loop with no main form, so the tray icon stays alive until
             ' Application.Exit is called.
             Application.Run()
-            NotifyIcon.Visible = False
 
         Catch ex As Exception
             ' With Debug set to 1 the error is shown on screen; with any other value it is
@@ -223,6 +222,8 @@ Module mdlDownload
                 Email(ex)
             End If
 
+        Finally
+            NotifyIcon.Visible = False
         End Try
     End Sub
 
