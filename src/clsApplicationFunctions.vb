@@ -33,8 +33,9 @@ Public Class clsApplicationFunctions
                     strPath = strPath + "\Users.csv"
                     ' This collapses the doubled separator when the folder already ends with a
                     ' backslash, e.g. "C:\Out\" gives "C:\Out\\Users.csv", which becomes
-                    ' "C:\Out\Users.csv".
-                    strPath = Replace(strPath, "\\", "\")
+                    ' "C:\Out\Users.csv". The first two characters are kept, so a network folder
+                    ' "\\server\share" keeps its leading double backslash.
+                    strPath = Left(strPath, 2) & Replace(Mid(strPath, 3), "\\", "\")
                     oSw = New StreamWriter(strPath)
                     Dim sqlparam(0) As SqlParameter
                     ' Only users whose UserIsActive matches "True" are exported.
@@ -51,7 +52,7 @@ Public Class clsApplicationFunctions
                         ' the export with False.
                         UserName = ds.Tables(0).Rows(intCount).Item("UserName")
                         UserPassword = ds.Tables(0).Rows(intCount).Item("UserPassword")
-                        oSw.WriteLine(UserID & "," & UserName & "," & UserPassword & "," & ds.Tables(0).Rows(intCount).Item("UserIsActive"))
+                        oSw.WriteLine(UserID & "," & CsvField(UserName) & "," & CsvField(UserPassword) & "," & ds.Tables(0).Rows(intCount).Item("UserIsActive"))
                     Next
             End Select
             blnOK = True
@@ -59,14 +60,27 @@ Public Class clsApplicationFunctions
             MessageBox.Show(exp.Message)
         Finally
             ' The writer is flushed and closed even after a failure, so rows written before the
-            ' error stay in the file.
+            ' error stay in the file. A flush that fails, e.g. on a full disk, still closes the
+            ' file, whose finalizer would otherwise throw the failed write again and end the program.
             If oSw IsNot Nothing Then
-                oSw.Flush()
-                oSw.Close()
-                oSw.Dispose()
+                Try
+                    oSw.Flush()
+                Finally
+                    oSw.Close()
+                    oSw.Dispose()
+                End Try
             End If
         End Try
         Return blnOK
 
+    End Function
+
+    ''' <summary>
+    ''' A field holding a comma, quote or line break is quoted, with its quotes doubled; other
+    ''' fields stay as they are.
+    ''' </summary>
+    Private Shared Function CsvField(ByVal strField As String) As String
+        If strField.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return strField
+        Return """" & strField.Replace("""", """""") & """"
     End Function
 End Class

@@ -1,5 +1,6 @@
 Public Class frmStocktakeView
     Private m_guidID As Guid
+    Private m_blnDetail As Boolean
 
 #Region " Private Methods "
 
@@ -56,7 +57,7 @@ Public Class frmStocktakeView
             dgStocktake.DataBind()
 
         Catch ex As Exception
-
+            MessageBox.Show("PopulateDg - " & ex.Message)
         End Try
 
     End Sub
@@ -103,10 +104,10 @@ Public Class frmStocktakeView
 
     Private Sub dgStocktake_AfterRowsDeleted(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgStocktake.AfterRowsDeleted
 
-        ' Details are removed before their stocktake, so no detail is left pointing at a deleted
-        ' header.
-        clsStocktakeDetail.Delete(Me.m_guidID, True)
-        clsStocktake.Delete(Me.m_guidID)
+        ' A detail row removes just that line. A stocktake row removes its details before the
+        ' stocktake, so no detail is left pointing at a deleted header.
+        clsStocktakeDetail.Delete(Me.m_guidID, Not Me.m_blnDetail)
+        If Not Me.m_blnDetail Then clsStocktake.Delete(Me.m_guidID)
 
     End Sub
 
@@ -114,9 +115,11 @@ Public Class frmStocktakeView
 
         Dim dlgRes As DialogResult
 
-        ' The key is read here because AfterRowsDeleted runs once the rows are gone and can no
-        ' longer read them. Cells(0) must hold a Guid, or the cast throws.
+        ' The key and band are read here because AfterRowsDeleted runs once the rows are gone and
+        ' can no longer read them. Cells(0) must hold a Guid, or the cast throws: the StocktakeID
+        ' of a stocktake row, the StocktakeDetailID of a detail row.
         Me.m_guidID = CType(Me.dgStocktake.DisplayLayout.ActiveRow.Cells(0).Value, System.Guid)
+        Me.m_blnDetail = Me.dgStocktake.DisplayLayout.ActiveRow.Band.Index > 0
 
         'Prompt for confirmation
 
@@ -302,7 +305,7 @@ Public Class frmStocktakeView
             ds.Tables.Add(dt)
 
         Catch ex As Exception
-
+            Throw New ApplicationException("CreateExportDataset: " & ex.Message, ex)
         End Try
 
         Return ds
@@ -458,14 +461,15 @@ Public Class frmStocktakeView
             Me.m_strFilePath = ofd.FileName
             ' dgExport is hidden, but the exporter writes from its bound rows and layout. It must
             ' be bound before Export is called.
-            populate_dgExport()
+            ' A failed populate has shown its error, and no sheet is written.
+            If Not populate_dgExport() Then Return
             UltraGridExcelExporter1.Export(dgExport, Me.m_strFilePath)
         End If
         Me.lblStatus.Text = "Creating excel sheet...complete..."
         Application.DoEvents()
     End Sub
 
-    Private Sub populate_dgExport()
+    Private Function populate_dgExport() As Boolean
         Dim ds As DataSet
 
         Try
@@ -474,10 +478,13 @@ Public Class frmStocktakeView
 
             Threading.Thread.Sleep(1)
             Application.DoEvents()
+            Return True
         Catch ex As Exception
-
+            Me.lblStatus.Text = ""
+            MessageBox.Show("populate_dgExport - " & ex.Message)
+            Return False
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' These column keys are the names created in Create_Export. Renaming a column there makes

@@ -38,7 +38,7 @@ Public Class frmWait
             clsApplicationFunctions.CreateCSV(strPath, clsApplicationFunctions.ExportType.Users) 'sending file path to create csv file
 
         Catch exp As Exception
-
+            MessageBox.Show(exp.Message)
         End Try
         ' The form closes whether the export succeeded or failed.
         Me.Close()

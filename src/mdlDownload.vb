@@ -541,7 +541,7 @@ Module mdlDownload
                 Dim pDescription As String = dsProducts.Tables(0).Rows(i)("ProductDescription")
                 Dim pCost As Decimal = dsProducts.Tables(0).Rows(i)("ProductCost")
 
-                strSql = "INSERT INTO Products (ProductID, ProductBarcode, ProductDescription, ProductCost) VALUES ('" & pId.ToString() & "', '" & Replace(pBarcode, "'", "''") & "', '" & Replace(pDescription, "'", "''") & "', " & pCost & ")"
+                strSql = "INSERT INTO Products (ProductID, ProductBarcode, ProductDescription, ProductCost) VALUES ('" & pId.ToString() & "', '" & Replace(pBarcode, "'", "''") & "', '" & Replace(pDescription, "'", "''") & "', " & pCost.ToString(Globalization.CultureInfo.InvariantCulture) & ")"
 
                 sqlCmd = New SqlCeCommand(strSql, slqCEconnection)
                 sqlCmd.CommandType = CommandType.Text
@@ -552,6 +552,7 @@ Module mdlDownload
 
         Catch ex As PipeException
             MsgBox("Primeworks - " & ex.Message)
+            Return False
         Catch ex As Exception
             MsgBox("loadRemoteDbInToDataset() : " & ex.ToString)
             Return False
@@ -564,9 +565,9 @@ Module mdlDownload
 
 
     ''' <summary>
-    ''' Copies the device's Stocktake and StocktakeDetail rows into memory, clears both device
-    ''' tables, then inserts the copies centrally. The central inserts run only if the first part
-    ''' left the result True.
+    ''' Copies the device's Stocktake and StocktakeDetail rows into memory, inserts the copies
+    ''' centrally, then clears both device tables. A failed central insert returns False before the
+    ''' clearing, so the rows stay on the device for the next connection.
     ''' </summary>
     Private Function Load_RecordsToDatabase() As Boolean
         Load_RecordsToDatabase = True
@@ -605,6 +606,86 @@ Module mdlDownload
             adapter.Fill(dsStockTakeDetail, "StocktakeDetail")
             Thread.Sleep(100)
 
+            Try
+                'Add all records to SQL database
+                If Load_RecordsToDatabase = True Then
+
+                    ' One timestamp for the whole download, stored as the upload date of every detail
+                    ' row inserted in this pass.
+                    m_dtDownload = Now()
+
+                    Using dbConnection As New SqlConnection(gstrConnectionString)
+                        dbConnection.Open()
+                        Dim i As Integer
+
+                        Dim sId As Guid
+                        Dim sDate As Date
+                        Dim sNoOfItems As Integer
+                        Dim sTotalCost As Decimal
+                        ' Stocktake headers go in before their details, so each detail's StocktakeID
+                        ' refers to a header already inserted in this pass.
+                        For i = 0 To dsStockTake.Tables(0).Rows.Count - 1
+                            sId = If(dsStockTake.Tables(0).Rows(i)("StocktakeID") Is Nothing, Guid.Empty, dsStockTake.Tables(0).Rows(i)("StocktakeID"))
+                            sDate = dsStockTake.Tables(0).Rows(i)("StocktakeDate")
+                            sNoOfItems = dsStockTake.Tables(0).Rows(i)("StocktakeNoOfItems")
+                            sTotalCost = dsStockTake.Tables(0).Rows(i)("StocktakeTotalCost")
+
+                            'Insert stocktake into database
+                            clsStocktake.Insert(dbConnection, _
+                                                sId, _
+                                                sDate, _
+                                               sNoOfItems, _
+                                               sTotalCost, _
+                                               False, _
+                                               False)
+
+
+                        Next
+
+                        Dim stId As Guid
+                        Dim dId As Guid
+                        Dim pId As Guid
+                        Dim dDate As Date
+                        Dim dWeight As Decimal
+                        Dim dQty As Integer
+                        Dim dCost As Decimal
+                        Dim dUploadDate As Date
+                        For i = 0 To dsStockTakeDetail.Tables(0).Rows.Count - 1
+                            stId = If(dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailID") Is Nothing, Guid.Empty, dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailID"))
+                            dId = If(dsStockTakeDetail.Tables(0).Rows(i)("StocktakeID") Is Nothing, Guid.Empty, dsStockTakeDetail.Tables(0).Rows(i)("StocktakeID"))
+                            dDate = dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailDate")
+                            pId = If(dsStockTakeDetail.Tables(0).Rows(i)("ProductID") Is Nothing, Guid.Empty, dsStockTakeDetail.Tables(0).Rows(i)("ProductID"))
+                            dWeight = dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailWeight")
+                            dQty = dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailQty")
+                            dCost = dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailCost")
+                            dUploadDate = m_dtDownload
+
+
+                            'Insert stocktake detail into database
+                            clsStocktakeDetail.Insert(dbConnection, _
+                                                stId, _
+                                                dId, _
+                                                dDate, _
+                                               pId, _
+                                                dWeight, _
+                                                dQty, _
+                                                dCost, _
+                                                dUploadDate)
+
+
+                        Next
+                        dbConnection.Close()
+                    End Using
+
+
+                End If
+
+            Catch ex As Exception
+
+                MsgBox("loadRemoteDbInToDataset - SQL insert() : " & ex.ToString)
+                Return False
+            End Try
+
             'Delete table after downloaded
             strSql = "DELETE FROM Stocktake"
             Dim sqlCmd As SqlCeCommand = New SqlCeCommand(strSql, slqCEconnection)
@@ -628,90 +709,6 @@ Module mdlDownload
             slqCEconnection.Close()
             slqCEconnection.Dispose()
         End Try
-
-
-        Try
-            'Add all records to SQL database
-            If Load_RecordsToDatabase = True Then
-
-                ' One timestamp for the whole download, stored as the upload date of every detail
-                ' row inserted in this pass.
-                m_dtDownload = Now()
-
-                Using dbConnection As New SqlConnection(gstrConnectionString)
-                    dbConnection.Open()
-                    Dim i As Integer
-
-                    Dim sId As Guid
-                    Dim sDate As Date
-                    Dim sNoOfItems As Integer
-                    Dim sTotalCost As Decimal
-                    ' Stocktake headers go in before their details, so each detail's StocktakeID
-                    ' refers to a header already inserted in this pass.
-                    For i = 0 To dsStockTake.Tables(0).Rows.Count - 1
-                        sId = If(dsStockTake.Tables(0).Rows(i)("StocktakeID") Is Nothing, Guid.Empty, dsStockTake.Tables(0).Rows(i)("StocktakeID"))
-                        sDate = dsStockTake.Tables(0).Rows(i)("StocktakeDate")
-                        sNoOfItems = dsStockTake.Tables(0).Rows(i)("StocktakeNoOfItems")
-                        sTotalCost = dsStockTake.Tables(0).Rows(i)("StocktakeTotalCost")
-
-                        'Insert stocktake into database
-                        clsStocktake.Insert(dbConnection, _
-                                            sId, _
-                                            sDate, _
-                                           sNoOfItems, _
-                                           sTotalCost, _
-                                           False, _
-                                           False)
-
-
-                    Next
-
-                    Dim stId As Guid
-                    Dim dId As Guid
-                    Dim pId As Guid
-                    Dim dDate As Date
-                    Dim dWeight As Decimal
-                    Dim dQty As Integer
-                    Dim dCost As Decimal
-                    Dim dUploadDate As Date
-                    For i = 0 To dsStockTakeDetail.Tables(0).Rows.Count - 1
-                        stId = If(dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailID") Is Nothing, Guid.Empty, dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailID"))
-                        dId = If(dsStockTakeDetail.Tables(0).Rows(i)("StocktakeID") Is Nothing, Guid.Empty, dsStockTakeDetail.Tables(0).Rows(i)("StocktakeID"))
-                        dDate = dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailDate")
-                        pId = If(dsStockTakeDetail.Tables(0).Rows(i)("ProductID") Is Nothing, Guid.Empty, dsStockTakeDetail.Tables(0).Rows(i)("ProductID"))
-                        dWeight = dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailWeight")
-                        dQty = dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailQty")
-                        dCost = dsStockTakeDetail.Tables(0).Rows(i)("StocktakeDetailCost")
-                        dUploadDate = m_dtDownload
-
-
-                        'Insert stocktake detail into database
-                        clsStocktakeDetail.Insert(dbConnection, _
-                                            stId, _
-                                            dId, _
-                                            dDate, _
-                                           pId, _
-                                            dWeight, _
-                                            dQty, _
-                                            dCost, _
-                                            dUploadDate)
-
-
-                    Next
-                    dbConnection.Close()
-                End Using
-
-
-            End If
-
-        Catch ex As Exception
-
-            MsgBox("loadRemoteDbInToDataset - SQL insert() : " & ex.ToString)
-            Return False
-        End Try
-
-
-
 
     End Function
 
@@ -738,6 +735,7 @@ Module mdlDownload
         sqlCommand.Parameters.Add(paramItemId)
 
         returnValue = sqlCommand.ExecuteScalar()
+        sqlConnection.Close()
 
         If returnValue = Nothing Then
             CheckIfItemExistsInDatabase = False
@@ -784,6 +782,7 @@ Module mdlDownload
         sqlCommand.Parameters.Add(paramItemPrice)
 
         returnValue = sqlCommand.ExecuteNonQuery()
+        sqlConnection.Close()
 
     End Function
 
@@ -808,6 +807,7 @@ Module mdlDownload
 
         sqlConnection.Open()
         returnValue = sqlCommand.ExecuteScalar()
+        sqlConnection.Close()
 
         Return returnValue
 
@@ -836,6 +836,7 @@ Module mdlDownload
         sqlCommand.Parameters.Add(paramItemCount)
 
         sqlCommand.ExecuteNonQuery()
+        sqlConnection.Close()
 
         Return 1
 
@@ -862,6 +863,7 @@ Module mdlDownload
 
             'Check Return Values
             Dim returnValue As Object = sqlCommand.ExecuteScalar()
+            sqlConnection.Close()
 
         Catch ex As Exception
             MsgBox(ex.Message.ToString)

@@ -42,11 +42,11 @@ Public Class DeviceSyncTests
 
     ''' <summary>
     ''' Runs the program's handler of ActiveSync's Active event; True when the review window opened.
-    ''' A message box fails the test.
+    ''' A message box fails the test, unless listMessages is given to take the messages.
     ''' </summary>
-    Private Function Sync() As Boolean
+    Private Function Sync(Optional ByVal listMessages As List(Of String) = Nothing) As Boolean
         Dim blnReview As Boolean = False
-        Dim listOther As New List(Of String)
+        Dim listOther As List(Of String) = If(listMessages, New List(Of String))
         Try
             RunSta(Sub()
                        Using Watch(Sub(frm)
@@ -64,7 +64,7 @@ Public Class DeviceSyncTests
         Finally
             Environment.SetEnvironmentVariable("DEVICE_FOLDER", Nothing)
         End Try
-        Assert.Equal("", String.Join(vbLf, listOther))
+        If listMessages Is Nothing Then Assert.Equal("", String.Join(vbLf, listOther))
         Return blnReview
     End Function
 
@@ -100,10 +100,39 @@ Public Class DeviceSyncTests
         Assert.Equal(1.25D, CDec(drDetail("StocktakeDetailWeight")))
         Assert.InRange(CDate(drDetail("StocktakeDetailUploadDate")), dtBefore, Now)
 
-        ' A second sync brings nothing new: no user twice on the device and no review.
+        ' A second sync brings nothing new: no user twice on the device and no review. It runs
+        ' under a culture whose decimal separator is a comma, and the costs still reach the device.
         Environment.SetEnvironmentVariable("DEVICE_FOLDER", Path.GetDirectoryName(Path.GetDirectoryName(strDatabase)))
-        Assert.False(Sync())
+        Dim ciOld As Globalization.CultureInfo = Nothing
+        RunSta(Sub()
+                   ciOld = Threading.Thread.CurrentThread.CurrentCulture
+                   Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+               End Sub)
+        Try
+            Assert.False(Sync())
+        Finally
+            RunSta(Sub() Threading.Thread.CurrentThread.CurrentCulture = ciOld)
+        End Try
         Assert.Equal({"admin"}, DeviceColumn("SELECT UserName FROM Users"))
+        Assert.Equal({"2.5", "4.25"}, DeviceColumn("SELECT CAST(ProductCost AS TEXT) FROM Products"))
+    End Sub
+
+    <Fact>
+    Public Sub UnreachableCentralDatabaseKeepsStocktakesOnDevice()
+        ResetCentral()
+        MakeDevice(True)
+        DeviceExec("INSERT INTO Stocktake VALUES (@p0, '2026-12-15 10:00:00', 1, 8.5)", Guid.NewGuid.ToString())
+        Dim strOld As String = mdlDownload.gstrConnectionString
+        Dim listMessages As New List(Of String)
+        mdlDownload.gstrConnectionString = UnreachableCentral()
+        Try
+            Sync(listMessages)
+        Finally
+            mdlDownload.gstrConnectionString = strOld
+        End Try
+
+        Assert.Contains(listMessages, Function(s) s.StartsWith("loadRemoteDbInToDataset - SQL insert()"))
+        Assert.Single(DeviceColumn("SELECT StocktakeID FROM Stocktake"))
     End Sub
 
     <Fact>

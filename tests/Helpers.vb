@@ -33,6 +33,13 @@ Module Helpers
         Return guidID
     End Function
 
+    ''' <summary>
+    ''' The central database's connection string with a port where nothing listens.
+    ''' </summary>
+    Function UnreachableCentral() As String
+        Return mdlDownload.gstrConnectionString.Replace(",14330", ",1") & ";Connect Timeout=2"
+    End Function
+
     Private m_thrUi As Threading.Thread
     Private ReadOnly m_bcBodies As New Concurrent.BlockingCollection(Of Action)
 

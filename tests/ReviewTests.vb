@@ -106,6 +106,12 @@ Public Class ReviewTests
         OpenReview(Sub(frm)
                        Dim dgInner As Control = frm.dgStocktake.Controls(0)
                        dgInner.Focus()
+                       ' A detail row, reached through the stocktake's expander, removes just that line.
+                       m_dlgAnswer = DialogResult.Yes
+                       CType(dgInner, DataGrid).NavigateTo(0, "Stocktake")
+                       CallPrivate(dgInner, "ProcessCmdKey", New Message(), Keys.Delete)
+                       Assert.Equal(1, Query("SELECT * FROM [StocktakeDetail] WHERE [StocktakeID] = @ID", New SqlParameter("@ID", m_guidToExport)).Rows.Count)
+                       CType(dgInner, DataGrid).NavigateBack()
                        For Each dlgAnswer As DialogResult In {DialogResult.No, DialogResult.Yes}
                            m_dlgAnswer = dlgAnswer
                            CallPrivate(dgInner, "ProcessCmdKey", New Message(), Keys.Delete)
@@ -113,7 +119,7 @@ Public Class ReviewTests
                        Next
                        Assert.Empty(Shown(frm, 0))
                    End Sub)
-        Assert.Equal({"Deleting 1 row(s). Continue ?", "Deleting 1 row(s). Continue ?"}, m_listMessages)
+        Assert.Equal({"Deleting 1 row(s). Continue ?", "Deleting 1 row(s). Continue ?", "Deleting 1 row(s). Continue ?"}, m_listMessages)
         Assert.Equal({"Apple", "Cherry"}, Query("SELECT p.[ProductDescription] FROM [StocktakeDetail] d INNER JOIN [Products] p ON p.[ProductID] = d.[ProductID] ORDER BY p.[ProductDescription]").
                      Rows.Cast(Of DataRow).Select(Function(dr) dr(0).ToString()))
     End Sub
@@ -140,6 +146,25 @@ Public Class ReviewTests
             Assert.Equal(NPOI.HSSF.Util.HSSFColor.Blue.Index, fntNote.Color)
             Assert.Equal(8.0, fntNote.FontHeightInPoints)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub CreateExcelWithoutDatabaseShowsErrorAndWritesNoSheet()
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xls")
+        Dim strStatus As String = Nothing
+        Dim strOld As String = mdlDownload.gstrConnectionString
+        Try
+            OpenReview(Sub(frm)
+                           mdlDownload.gstrConnectionString = UnreachableCentral()
+                           frm.btnCreateExcel.PerformClick()
+                           strStatus = frm.lblStatus.Text
+                       End Sub, strFile)
+        Finally
+            mdlDownload.gstrConnectionString = strOld
+        End Try
+        Assert.StartsWith("populate_dgExport - ", m_listMessages.Single)
+        Assert.NotEqual("Creating excel sheet...complete...", strStatus)
+        Assert.False(File.Exists(strFile))
     End Sub
 
     <Fact>
