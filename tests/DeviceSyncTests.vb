@@ -122,14 +122,8 @@ Public Class DeviceSyncTests
         ResetCentral()
         MakeDevice(True)
         DeviceExec("INSERT INTO Stocktake VALUES (@p0, '2026-12-15 10:00:00', 1, 8.5)", Guid.NewGuid.ToString())
-        Dim strOld As String = mdlDownload.gstrConnectionString
         Dim listMessages As New List(Of String)
-        mdlDownload.gstrConnectionString = UnreachableCentral()
-        Try
-            Sync(listMessages)
-        Finally
-            mdlDownload.gstrConnectionString = strOld
-        End Try
+        WithoutCentral(Sub() Sync(listMessages))
 
         Assert.Contains(listMessages, Function(s) s.StartsWith("loadRemoteDbInToDataset - SQL insert()"))
         Assert.Single(DeviceColumn("SELECT StocktakeID FROM Stocktake"))

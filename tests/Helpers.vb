@@ -34,11 +34,18 @@ Module Helpers
     End Function
 
     ''' <summary>
-    ''' The central database's connection string with a port where nothing listens.
+    ''' Runs body with the central database's connection string pointed at a port where nothing
+    ''' listens, and puts the string back afterwards.
     ''' </summary>
-    Function UnreachableCentral() As String
-        Return mdlDownload.gstrConnectionString.Replace(",14330", ",1") & ";Connect Timeout=2"
-    End Function
+    Sub WithoutCentral(ByVal body As Action)
+        Dim strOld As String = mdlDownload.gstrConnectionString
+        mdlDownload.gstrConnectionString = strOld.Replace(",14330", ",1") & ";Connect Timeout=2"
+        Try
+            body()
+        Finally
+            mdlDownload.gstrConnectionString = strOld
+        End Try
+    End Sub
 
     Private m_thrUi As Threading.Thread
     Private ReadOnly m_bcBodies As New Concurrent.BlockingCollection(Of Action)

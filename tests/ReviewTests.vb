@@ -152,16 +152,10 @@ Public Class ReviewTests
     Public Sub CreateExcelWithoutDatabaseShowsErrorAndWritesNoSheet()
         Dim strFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xls")
         Dim strStatus As String = Nothing
-        Dim strOld As String = mdlDownload.gstrConnectionString
-        Try
-            OpenReview(Sub(frm)
-                           mdlDownload.gstrConnectionString = UnreachableCentral()
-                           frm.btnCreateExcel.PerformClick()
-                           strStatus = frm.lblStatus.Text
-                       End Sub, strFile)
-        Finally
-            mdlDownload.gstrConnectionString = strOld
-        End Try
+        OpenReview(Sub(frm)
+                       WithoutCentral(Sub() frm.btnCreateExcel.PerformClick())
+                       strStatus = frm.lblStatus.Text
+                   End Sub, strFile)
         Assert.StartsWith("populate_dgExport - ", m_listMessages.Single)
         Assert.NotEqual("Creating excel sheet...complete...", strStatus)
         Assert.False(File.Exists(strFile))
