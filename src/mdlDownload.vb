@@ -28,8 +28,8 @@ Module mdlDownload
     Public gstrConnectionString As String = clsAppconfigSettings.ReadSetting("ConnectionString")
     Public gWorkSheetName As String = clsAppconfigSettings.ReadSetting("WorkSheetName")
 
-    Private WithEvents x_rapi As New RAPI
-    Private WithEvents x_Activesync As ActiveSync
+    Private WithEvents m_rapi As New RAPI
+    Private WithEvents m_activesync As ActiveSync
     Private WithEvents NotifyIcon As New NotifyIcon
 
     Private WithEvents openMenu As ToolStripItem
@@ -174,7 +174,7 @@ Module mdlDownload
 
             ' Assigning the WithEvents field hooks m_activesync_Active, which does all the device
             ' work when a device connects.
-            x_Activesync = x_rapi.ActiveSync
+            m_activesync = m_rapi.ActiveSync
 
             Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
             ' The resource name must match the embedded icon's full name.
@@ -300,7 +300,7 @@ Module mdlDownload
     ''' Order matters: connect, push users and products to the device, pull stocktakes back,
     ''' disconnect, and only then show the review form.
     ''' </summary>
-    Private Sub m_activesync_Active() Handles x_Activesync.Active
+    Private Sub m_activesync_Active() Handles m_activesync.Active
 
         Dim dsTemp As New DataSet
 
@@ -309,7 +309,7 @@ Module mdlDownload
             Dim strDatabaseFileName As String = clsAppconfigSettings.ReadSetting("FilePath")
 
 
-            x_rapi.Connect()
+            m_rapi.Connect()
 
             m_frm = New frmWait("Uploading Files to mobile device please wait...", True)
             m_frm.TopMost = True
@@ -336,7 +336,7 @@ Module mdlDownload
             'Update database
             Load_RecordsToDatabase()
 
-            x_rapi.Disconnect()
+            m_rapi.Disconnect()
 
 
             Application.DoEvents()
@@ -358,7 +358,7 @@ Module mdlDownload
 
     End Sub
 
-    Private Sub x_Activesync_Disconnect() Handles x_Activesync.Disconnect
+    Private Sub m_activesync_Disconnect() Handles m_activesync.Disconnect
 
     End Sub
 
@@ -379,7 +379,7 @@ Module mdlDownload
         ' Documents\x.sdf". A string with no "=" throws here.
         strPath = strSplit(1)
         'Download file from mobile device if it exists
-        If x_rapi.DeviceFileExists(strPath) Then
+        If m_rapi.DeviceFileExists(strPath) Then
 
             checkDatabaseExists = True
         End If

@@ -1,7 +1,7 @@
 Public Class StartTests
     Inherits UiTest
 
-    Private Shared ReadOnly m_piRapi As PropertyInfo = GetType(mdlDownload).GetProperty("x_rapi", BindingFlags.NonPublic Or BindingFlags.Static)
+    Private Shared ReadOnly m_piRapi As PropertyInfo = GetType(mdlDownload).GetProperty("m_rapi", BindingFlags.NonPublic Or BindingFlags.Static)
 
     <Fact>
     Public Sub StartAddsAdminAndSecondCopyExits()
@@ -54,7 +54,7 @@ Public Class StartTests
         ' Main hides the tray icon once Exit has ended its loop. As when the program's process
         ' ends, the device is no longer handled, so the sync tests run the handler alone.
         Assert.False(CType(GetPrivate(GetType(mdlDownload), "NotifyIcon"), NotifyIcon).Visible)
-        GetType(mdlDownload).GetProperty("x_Activesync", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+        GetType(mdlDownload).GetProperty("m_activesync", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         Assert.Equal({"True Download Utitility - Waiting for Connection Saving Settings... Program Restarted &Data/&Setup/&Exit",
                       "True Download Utitility - Waiting for Connection Please connect mobile device via USB to download database &Data/&Setup/&Exit"}, listSeen)
         Assert.Equal("", clsAppconfigSettings.ReadSetting("StartUpMessage"))
