@@ -147,10 +147,10 @@ Public Class frmStocktakeView
         Dim iRowNumberToWriteIn As Integer = 0
         Dim iRow As Integer
         Dim bResult As Boolean = False
-        Dim x As Infragistics.Excel.Workbook
-        Dim y As Infragistics.Excel.Worksheet
-        Dim x1 As Infragistics.Excel.Workbook
-        Dim y1 As Infragistics.Excel.Worksheet
+        Dim wbExisting As Infragistics.Excel.Workbook
+        Dim wsExisting As Infragistics.Excel.Worksheet
+        Dim wbNew As Infragistics.Excel.Workbook
+        Dim wsNew As Infragistics.Excel.Worksheet
 
         Try
 
@@ -159,19 +159,19 @@ Public Class frmStocktakeView
             If System.IO.File.Exists(strFile) Then
 
                 'load an existing workbook
-                x = Infragistics.Excel.Workbook.Load(strFile)
+                wbExisting = Infragistics.Excel.Workbook.Load(strFile)
                 'load worksheet
-                y = x.Worksheets("Barcode")
+                wsExisting = wbExisting.Worksheets("Barcode")
 
                 'check first empty row
-                While (Not (String.IsNullOrEmpty(y.Rows(iRowNumberToWriteIn).Cells(0).Value)))
+                While (Not (String.IsNullOrEmpty(wsExisting.Rows(iRowNumberToWriteIn).Cells(0).Value)))
                     iRowNumberToWriteIn = iRowNumberToWriteIn + 1
                 End While
 
                 'add header for column is first write
                 If iRowNumberToWriteIn = 0 Then
                     For iCol = 0 To ds.Tables(0).Columns.Count - 1
-                        y.Rows(iRowNumberToWriteIn).Cells(iCol).Value = ds.Tables(0).Columns(iCol).ColumnName
+                        wsExisting.Rows(iRowNumberToWriteIn).Cells(iCol).Value = ds.Tables(0).Columns(iCol).ColumnName
                     Next
                     iRowNumberToWriteIn = iRowNumberToWriteIn + 1
                 End If
@@ -180,41 +180,41 @@ Public Class frmStocktakeView
                     For iCol = 0 To ds.Tables(0).Columns.Count - 1
                         ' Values are written by column index, so the sheet's existing columns must
                         ' be in the same order as the table's.
-                        y.Rows(iRowNumberToWriteIn).Cells(iCol).Value = ds.Tables(0).Rows(iRow)(iCol)
+                        wsExisting.Rows(iRowNumberToWriteIn).Cells(iCol).Value = ds.Tables(0).Rows(iRow)(iCol)
                     Next
                     iRowNumberToWriteIn = iRowNumberToWriteIn + 1
                 Next
 
-                x.Save(strFile)
+                wbExisting.Save(strFile)
 
             Else
 
                 'create Excel file
-                x1 = New Infragistics.Excel.Workbook()
+                wbNew = New Infragistics.Excel.Workbook()
 
                 'Add worksheet
-                y1 = x1.Worksheets.Add("Barcode")
+                wsNew = wbNew.Worksheets.Add("Barcode")
 
                 'check first empty row
-                While (Not (String.IsNullOrEmpty(y1.Rows(iRowNumberToWriteIn).Cells(0).Value)))
+                While (Not (String.IsNullOrEmpty(wsNew.Rows(iRowNumberToWriteIn).Cells(0).Value)))
                     iRowNumberToWriteIn = iRowNumberToWriteIn + 1
                 End While
 
                 If iRowNumberToWriteIn = 0 Then
                     For iCol = 0 To ds.Tables(0).Columns.Count - 1
-                        y1.Rows(iRowNumberToWriteIn).Cells(iCol).Value = ds.Tables(0).Columns(iCol).ColumnName
+                        wsNew.Rows(iRowNumberToWriteIn).Cells(iCol).Value = ds.Tables(0).Columns(iCol).ColumnName
                     Next
                     iRowNumberToWriteIn = iRowNumberToWriteIn + 1
                 End If
 
                 For iRow = 0 To ds.Tables(0).Rows.Count - 1
                     For iCol = 0 To ds.Tables(0).Columns.Count - 1
-                        y1.Rows(iRowNumberToWriteIn).Cells(iCol).Value = ds.Tables(0).Rows(iRow)(iCol)
+                        wsNew.Rows(iRowNumberToWriteIn).Cells(iCol).Value = ds.Tables(0).Rows(iRow)(iCol)
                     Next
                     iRowNumberToWriteIn = iRowNumberToWriteIn + 1
                 Next
 
-                x1.Save(strFile)
+                wbNew.Save(strFile)
             End If
 
             bResult = True
