@@ -550,7 +550,7 @@ Public Class frmStocktakeView
         Dim dt As DataTable
         Dim dcProductBarcode, dcProductDescription, dcProductCost As DataColumn
         Dim dcStocktakeDetailQty, dcStocktakeDetailWeight, dcStocktakeDetailCost As DataColumn
-        Dim pID, pCost, pTotalWeight, pTotalCost As Decimal
+        Dim pWeight, pCost, pTotalWeight, pTotalCost As Decimal
         Dim newRow As DataRow
         Dim dv As DataView
         Dim rTotalProduct As Integer
@@ -595,21 +595,21 @@ Public Class frmStocktakeView
                 dv.RowFilter = "ProductDescription = '" + dss.Tables(0).Rows(i).Item("ProductDescription").ToString.Replace("'", "''") + "'"
 
                 pCost = 0
-                pID = 0
+                pWeight = 0
                 rTotalProduct = 0
                 Dim rowView As DataRowView
                 ' The filter sums every row with this description, not just the adjacent run. For
                 ' example, A (1.5 kg, qty 1, $3) and A (2.0 kg, qty 1, $4) give one row of 3.5 kg,
                 ' qty 2, $7.
                 For Each rowView In dv
-                    pID = pID + rowView.Item("StocktakeDetailWeight")
+                    pWeight = pWeight + rowView.Item("StocktakeDetailWeight")
                     rTotalProduct = rTotalProduct + rowView.Item("StocktakeDetailQty")
                     pCost = pCost + rowView.Item("StocktakeDetailCost")
                 Next
 
                 ' The grand totals are built from the per-product sums. With A at 3.5 kg, 2, $7
                 ' and B at 0 kg, 3, $6, the Total row is 3.5 kg, 5, $13.
-                pTotalWeight = pTotalWeight + pID
+                pTotalWeight = pTotalWeight + pWeight
                 pTotalCost = pTotalCost + pCost
                 TotalProduct = TotalProduct + rTotalProduct
 
@@ -619,7 +619,7 @@ Public Class frmStocktakeView
                 ' Per-unit cost is taken from the first row of the group, while weight, qty and
                 ' cost are the group sums.
                 newRow("ProductCost") = dss.Tables(0).Rows(i).Item("ProductCost")
-                newRow("StocktakeDetailWeight") = pID
+                newRow("StocktakeDetailWeight") = pWeight
                 newRow("StocktakeDetailQty") = rTotalProduct
                 newRow("StocktakeDetailCost") = pCost
                 dt.Rows.Add(newRow)
