@@ -245,7 +245,7 @@ Public Class frmStocktakeView
     Private Sub WriteToExcel()
         'Display the Excel window
         Dim excelWindow As New SaveFileDialog
-        Dim tt As Threading.Thread
+        Dim thrGetFile As Threading.Thread
         Me.m_strFilePath = ""
         excelWindow.Filter = "xls files (*.xls)|*.xls"
         excelWindow.RestoreDirectory = True
@@ -255,9 +255,9 @@ Public Class frmStocktakeView
 
         If Not String.IsNullOrEmpty(Me.m_strFilePath) Then
             ' GetFile runs off the UI thread, so it must not touch the form's controls.
-            tt = New Threading.Thread(AddressOf Me.GetFile)
-            tt.SetApartmentState(Threading.ApartmentState.STA)
-            tt.Start()
+            thrGetFile = New Threading.Thread(AddressOf Me.GetFile)
+            thrGetFile.SetApartmentState(Threading.ApartmentState.STA)
+            thrGetFile.Start()
         End If
     End Sub
 
@@ -431,7 +431,7 @@ Public Class frmStocktakeView
 
 #Region "Form Events"
 
-    Private Sub frmRecordsCollected_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmStocktakeView_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' The default range runs from this time yesterday to now.
         Me.dtFrom.Value = Now.AddDays(-1)
@@ -448,17 +448,17 @@ Public Class frmStocktakeView
 #Region "excel from infra"
 
     Private Sub Export()
-        Dim ofd As SaveFileDialog = New SaveFileDialog
+        Dim sfd As SaveFileDialog = New SaveFileDialog
         ' DoEvents lets the label repaint before the save dialog and the export hold the UI
         ' thread.
         Me.lblStatus.Text = "Please wait creating excel sheet..."
         Application.DoEvents()
 
         Me.m_strFilePath = ""
-        ofd.Filter = "xls files (*.xls)|*.xls"
-        ofd.RestoreDirectory = True
-        If ofd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            Me.m_strFilePath = ofd.FileName
+        sfd.Filter = "xls files (*.xls)|*.xls"
+        sfd.RestoreDirectory = True
+        If sfd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            Me.m_strFilePath = sfd.FileName
             ' dgExport is hidden, but the exporter writes from its bound rows and layout. It must
             ' be bound before Export is called.
             ' A failed populate has shown its error, and no sheet is written.
