@@ -443,14 +443,14 @@ Module mdlDownload
             Dim strSql As String
             Dim sqlCmd As SqlCeCommand
 
-            Dim dtSDSData As DataSet
+            Dim dsUsers As DataSet
             Dim param() As SqlParameter
             ReDim param(0)
             ' Only users with UserIsActive = True are sent, which is why every inserted row
             ' carries UserIsActive 1.
             param(0) = New SqlParameter("@UserIsActive", True)
-            dtSDSData = clsUsers.GetDataSet(param)
-            For i = 0 To dtSDSData.Tables(0).Rows.Count - 1
+            dsUsers = clsUsers.GetDataSet(param)
+            For i = 0 To dsUsers.Tables(0).Rows.Count - 1
 
                 'Clear data in mobile database
                 If i = 0 Then
@@ -462,9 +462,9 @@ Module mdlDownload
 
                 End If
 
-                Dim uId As Guid = If(dtSDSData.Tables(0).Rows(i)("UserID") Is Nothing, Guid.Empty, dtSDSData.Tables(0).Rows(i)("UserID"))
-                Dim uName As String = dtSDSData.Tables(0).Rows(i)("UserName")
-                Dim uPassword As String = dtSDSData.Tables(0).Rows(i)("UserPassword")
+                Dim uId As Guid = If(dsUsers.Tables(0).Rows(i)("UserID") Is Nothing, Guid.Empty, dsUsers.Tables(0).Rows(i)("UserID"))
+                Dim uName As String = dsUsers.Tables(0).Rows(i)("UserName")
+                Dim uPassword As String = dsUsers.Tables(0).Rows(i)("UserPassword")
 
                 ' Single quotes in names and passwords are doubled so they stay inside the SQL
                 ' string literals.
@@ -478,7 +478,7 @@ Module mdlDownload
 
             Next
 
-            Dim dtCdxPoint As New DataSet
+            Dim dsMobileProducts As New DataSet
 
             'Download Products Table
             strSql = "SELECT * FROM Products"
@@ -488,9 +488,9 @@ Module mdlDownload
             ' on the device reach the central database.
             adapter = New SqlCeDataAdapter(strSql, slqCEconnection)
 
-            adapter.Fill(dtCdxPoint, "Products")
+            adapter.Fill(dsMobileProducts, "Products")
 
-            With dtCdxPoint
+            With dsMobileProducts
 
                 Using dbConnection As New SqlConnection(gstrConnectionString)
                     dbConnection.Open()
