@@ -180,8 +180,8 @@ Module mdlDownload
             ' The resource name must match the embedded icon's full name.
             ' GetManifestResourceStream returns Nothing otherwise, and the Icon constructor then
             ' throws into the Catch below.
-            Dim str As System.IO.Stream = asm.GetManifestResourceStream("Download_Utility.ic1.ico")
-            NotifyIcon.Icon = New System.Drawing.Icon(str)
+            Dim stmIcon As System.IO.Stream = asm.GetManifestResourceStream("Download_Utility.ic1.ico")
+            NotifyIcon.Icon = New System.Drawing.Icon(stmIcon)
             NotifyIcon.Text = "Download Utitility - Waiting for Connection"
             NotifyIcon.Visible = True
 
