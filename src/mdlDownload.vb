@@ -216,8 +216,8 @@ Module mdlDownload
         Catch ex As Exception
             ' With Debug set to 1 the error is shown on screen; with any other value it is
             ' e-mailed.
-            If CStr(ConfigurationManager.AppSettings("Debug")) = 1 Then
-                MsgBox(String.Format("Exception " & vbNewLine & "{0}" & vbNewLine & "Inner Execption " & vbNewLine & "{1}" & " - " & Date.Now, ex.Message.ToString(), ex.ToString()), MsgBoxStyle.Exclamation, "Error")
+            If ConfigurationManager.AppSettings("Debug") = 1 Then
+                MsgBox(String.Format("Exception " & vbNewLine & "{0}" & vbNewLine & "Inner Execption " & vbNewLine & "{1}" & " - " & Date.Now, ex.Message, ex.ToString()), MsgBoxStyle.Exclamation, "Error")
             Else
                 Email(ex)
             End If
@@ -302,11 +302,8 @@ Module mdlDownload
     ''' </summary>
     Private Sub m_activesync_Active() Handles m_activesync.Active
 
-        Dim dsTemp As New DataSet
-
         Try
 
-            Dim strDatabaseFileName As String = clsAppconfigSettings.ReadSetting("FilePath")
 
 
             m_rapi.Connect()
@@ -722,7 +719,6 @@ Module mdlDownload
 
         Dim sqlConnection As New SqlConnection(ConfigurationManager.AppSettings("ConnectionString"))
         Dim sqlCommand As New SqlCommand("CheckItemIdExists", sqlConnection)
-        Dim sqlDataAdapter As New SqlDataAdapter(sqlCommand)
         Dim returnValue As Object
 
         Dim paramItemId As New SqlParameter("@ItemId", SqlDbType.VarChar, 50)
@@ -754,8 +750,6 @@ Module mdlDownload
 
         Dim sqlConnection As New SqlConnection(ConfigurationManager.AppSettings("ConnectionString"))
         Dim sqlCommand As New SqlCommand("AddItem", sqlConnection)
-        Dim sqlDataAdapter As New SqlDataAdapter(sqlCommand)
-        Dim returnValue As Object
 
         'Parameters
         Dim paramItemId As New SqlParameter("@ItemId", SqlDbType.VarChar, 50)
@@ -781,7 +775,7 @@ Module mdlDownload
         sqlCommand.Parameters.Add(paramItemCount)
         sqlCommand.Parameters.Add(paramItemPrice)
 
-        returnValue = sqlCommand.ExecuteNonQuery()
+        sqlCommand.ExecuteNonQuery()
         sqlConnection.Close()
 
     End Function
@@ -793,7 +787,6 @@ Module mdlDownload
 
         Dim sqlConnection As New SqlConnection(ConfigurationManager.AppSettings("ConnectionString"))
         Dim sqlCommand As New SqlCommand("CheckItemCount", sqlConnection)
-        Dim sqlDataAdapter As New SqlDataAdapter(sqlCommand)
         Dim returnValue As Integer
 
         Dim paramItemId As New SqlParameter("@ItemId", SqlDbType.VarChar, 50)
@@ -820,7 +813,6 @@ Module mdlDownload
 
         Dim sqlConnection As New SqlConnection(ConfigurationManager.AppSettings("ConnectionString"))
         Dim sqlCommand As New SqlCommand("SetItemCount", sqlConnection)
-        Dim sqlDataAdapter As New SqlDataAdapter(sqlCommand)
 
         Dim paramItemId As New SqlParameter("@ItemId", SqlDbType.VarChar, 50)
         Dim paramItemCount As New SqlParameter("@ItemCount", SqlDbType.Int, 4)
@@ -848,7 +840,6 @@ Module mdlDownload
 
             Dim sqlConnection As New SqlConnection(ConfigurationManager.AppSettings("ConnectionString"))
             Dim sqlCommand As New SqlCommand("CheckItemPrice", sqlConnection)
-            Dim sqlDataAdapter As New SqlDataAdapter(sqlCommand)
 
             Dim paramItemId As New SqlParameter
             paramItemId.ParameterName = "@IId"
@@ -862,12 +853,11 @@ Module mdlDownload
             sqlCommand.CommandType = CommandType.StoredProcedure
 
             'Check Return Values
-            Dim returnValue As Object = sqlCommand.ExecuteScalar()
+            sqlCommand.ExecuteScalar()
             sqlConnection.Close()
 
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
-            Dim strException As String = ex.Message.ToString()
+            MsgBox(ex.Message)
             Email(ex)
         Finally
 
@@ -934,7 +924,7 @@ Module mdlDownload
         contents.Body &= vbNewLine
 
         ' Assigning Body replaces the newlines added above; the body holds only this text.
-        contents.Body = String.Format("Exception " & vbNewLine & "{0}" & vbNewLine & "Inner Execption " & vbNewLine & "{1}" & " - " & Date.Now, ex.Message.ToString(), ex.ToString())
+        contents.Body = String.Format("Exception " & vbNewLine & "{0}" & vbNewLine & "Inner Execption " & vbNewLine & "{1}" & " - " & Date.Now, ex.Message, ex.ToString())
 
         client.Credentials = New Net.NetworkCredential("YOUR_SMTP_USER", "YOUR_SMTP_PASSWORD")
         client.Send(contents)
