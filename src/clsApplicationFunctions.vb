@@ -16,16 +16,6 @@ Public Class clsApplicationFunctions
         Dim ds As DataSet
 
         Dim intCount As Integer
-
-        Dim strText As String
-        Dim strName As String
-        Dim strAddress1 As String
-        Dim strAddress2 As String
-        Dim strCity As String
-        Dim strState As String
-        Dim strZIP, strCountry, strPhone, strWebSite, strEMail As String
-        Dim strContact, strClubType As String
-        Dim s As New System.Text.StringBuilder
         Try
             Select Case enExport
                 Case ExportType.Labels
