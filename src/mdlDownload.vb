@@ -304,8 +304,6 @@ Module mdlDownload
 
         Try
 
-
-
             m_rapi.Connect()
 
             m_frm = New frmWait("Uploading Files to mobile device please wait...", True)
@@ -852,7 +850,6 @@ Module mdlDownload
             sqlConnection.Open()
             sqlCommand.CommandType = CommandType.StoredProcedure
 
-            'Check Return Values
             sqlCommand.ExecuteScalar()
             sqlConnection.Close()
 
